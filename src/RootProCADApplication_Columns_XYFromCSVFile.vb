@@ -142,7 +142,7 @@ Partial Public NotInheritable Class RootProCADApplication
             w += 1
             ' At most 10,000 shapes are examined, and any point markers beyond them are not
             ' written.
-            If w > 10000 Then
+            If w >= 10000 Then
                 Exit While
             End If
 
