@@ -29,8 +29,13 @@ Public Class MacroCommandTests
         Process.Start("sh", "-c """ & script.ToString() & """")
     End Sub
 
+    ''' <summary>xdotool arguments that type the CSV's full path into a dialog, then press the key.</summary>
+    Private Function TypedPath(key As String) As String
+        Return "type " & csvPath & "; xdotool key " & key
+    End Function
+
     Private Sub RunLoad(target As AddInHost)
-        Answer("Open", "type " & csvPath & "; xdotool key Return", "OK", "key Return")
+        Answer("Open", TypedPath("Return"), "OK", "key Return")
         Assert.True(target.Run(LoadCommand))
     End Sub
 
@@ -62,7 +67,7 @@ Public Class MacroCommandTests
     Public Sub SaveOverwritesTheFileWithPointsThatLoadBack()
         AddPoints(1.5, -2, 3, 4)
         File.WriteAllText(csvPath, "an older and longer content")
-        Answer("Save", "key ctrl+a; xdotool type " & csvPath & "; xdotool key Return", "OK", "key Return", "OK", "key Return")
+        Answer("Save", "key ctrl+a; xdotool " & TypedPath("Return"), "OK", "key Return", "OK", "key Return")
         Assert.True(host.Run(SaveCommand))
         Assert.Equal("1.5,-2" & vbCrLf & "3,4" & vbCrLf, File.ReadAllText(csvPath, ShiftJis))
         Dim loaded As AddInHost = StartedHost()
@@ -74,9 +79,9 @@ Public Class MacroCommandTests
     Public Sub CancelLeavesDrawingAndFileAsTheyWere()
         AddPoints(1, 2)
         File.WriteAllText(csvPath, "5,6" & vbCrLf)
-        Answer("Open", "type " & csvPath & "; xdotool key Escape")
+        Answer("Open", TypedPath("Escape"))
         Assert.True(host.Run(LoadCommand))
-        Answer("Save", "key ctrl+a; xdotool type " & csvPath & "; xdotool key Escape")
+        Answer("Save", "key ctrl+a; xdotool " & TypedPath("Escape"))
         Assert.True(host.Run(SaveCommand))
         Assert.Equal("1,2", Points(host))
         Assert.Equal("5,6" & vbCrLf, File.ReadAllText(csvPath))
@@ -87,7 +92,7 @@ Public Class MacroCommandTests
         For i As Integer = 1 To 10001
             AddPoints(i, 0)
         Next
-        Answer("Save", "key ctrl+a; xdotool type " & csvPath & "; xdotool key Return", "OK", "key Return")
+        Answer("Save", "key ctrl+a; xdotool " & TypedPath("Return"), "OK", "key Return")
         Assert.True(host.Run(SaveCommand))
         Assert.Equal(10000, File.ReadAllLines(csvPath).Length)
     End Sub
