@@ -56,6 +56,7 @@ Partial Public NotInheritable Class RootProCADApplication
 
         instring = "ABCE"
         Dim i As Integer = 0
+        Try
         While Not csvFile.EndOfStream
             instring = csvFile.ReadLine()
             ' An empty line ends the import, so any lines after a blank line are never read.
@@ -68,8 +69,9 @@ Partial Public NotInheritable Class RootProCADApplication
             ' Only lines with exactly two fields (UBound = 1) become markers. For example, "1.5,2"
             ' places a point at (1.5, 2), while "1,2,3" or "7" is skipped without counting.
             If UBound(strArray) = 1 Then
-                ' Double.Parse uses the current culture and throws on text that is not a number.
-                p = Geometry.CreatePoint(Double.Parse(strArray(0)), Double.Parse(strArray(1)))
+                ' Double.Parse reads "." as the decimal separator in any culture and throws on text
+                ' that is not a number; the reader is closed all the same.
+                p = Geometry.CreatePoint(Double.Parse(strArray(0), System.Globalization.CultureInfo.InvariantCulture), Double.Parse(strArray(1), System.Globalization.CultureInfo.InvariantCulture))
 
                 pmarker = dr.Shapes.AddPointMarker(p)
                 i = i + 1
@@ -78,7 +80,9 @@ Partial Public NotInheritable Class RootProCADApplication
 
         End While
 
+        Finally
         csvFile.Close()
+        End Try
 
         MessageBox.Show(i & " 個の点図形を作成しました")
 
@@ -129,9 +133,10 @@ Partial Public NotInheritable Class RootProCADApplication
             ' written.
             If s.GetType().Name = "PointMarkerShapeClass" Then
                 Dim pmarker As PointMarkerShape = s
-                ' Values are formatted with the current culture. Files read back by the import
-                ' command must use the same decimal separator.
-                instring = pmarker.Point.X & "," & pmarker.Point.Y & vbCrLf
+                ' Values are written with "." as the decimal separator in any culture, as the
+                ' import command reads them.
+                instring = pmarker.Point.X.ToString(System.Globalization.CultureInfo.InvariantCulture) & "," & _
+                    pmarker.Point.Y.ToString(System.Globalization.CultureInfo.InvariantCulture) & vbCrLf
 
                 csvFile.Write(instring)
 
