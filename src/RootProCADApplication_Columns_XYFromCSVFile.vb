@@ -52,9 +52,7 @@ Partial Public NotInheritable Class RootProCADApplication
         Dim instring As String
         Dim strArray As String()
         Dim p As RootPro.RootProCAD.Geometry.Point2d
-        Dim pmarker As RootPro.RootProCAD.PointMarkerShape
 
-        instring = "ABCE"
         Dim i As Integer = 0
         Try
         While Not csvFile.EndOfStream
@@ -73,7 +71,7 @@ Partial Public NotInheritable Class RootProCADApplication
                 ' that is not a number; the reader is closed all the same.
                 p = Geometry.CreatePoint(Double.Parse(strArray(0), System.Globalization.CultureInfo.InvariantCulture), Double.Parse(strArray(1), System.Globalization.CultureInfo.InvariantCulture))
 
-                pmarker = dr.Shapes.AddPointMarker(p)
+                dr.Shapes.AddPointMarker(p)
                 i = i + 1
 
             End If
