@@ -98,27 +98,27 @@ Partial Public NotInheritable Class RootProCADApplication
         Dim instring As String = ""
         Dim c As Integer = 0
 
-        Dim ofd As New System.Windows.Forms.SaveFileDialog()
+        Dim sfd As New System.Windows.Forms.SaveFileDialog()
 
-        ofd.InitialDirectory = ""
+        sfd.InitialDirectory = ""
 
-        ofd.FileName = "point_output.csv"
+        sfd.FileName = "point_output.csv"
 
-        ofd.Filter = _
+        sfd.Filter = _
             "CSV files (*.csv)|*.csv|All files (*.*)|*.*"
 
 
-        ofd.Title = "保存先のファイルを選択してください"
-        ofd.FilterIndex = 1
+        sfd.Title = "保存先のファイルを選択してください"
+        sfd.FilterIndex = 1
 
-        ofd.RestoreDirectory = True
+        sfd.RestoreDirectory = True
 
-        If ofd.ShowDialog() <> System.Windows.Forms.DialogResult.OK Then
+        If sfd.ShowDialog() <> System.Windows.Forms.DialogResult.OK Then
             Exit Sub
 
         End If
 
-        Dim csvPath As String = ofd.FileName
+        Dim csvPath As String = sfd.FileName
 
 
         Dim csvFile As System.IO.StreamWriter
